@@ -111,7 +111,7 @@ Module Module1
         Dim Type01 As Type
         Try
             c = Assembly.GetEntryAssembly.GetTypes
-            myInstanceFlags = BindingFlags.InvokeMethod Or BindingFlags.Instance Or BindingFlags.Public
+            myInstanceFlags = BindingFlags.InvokeMethod Or BindingFlags.Static Or BindingFlags.Public
             ' The host's notification class is found by name in the entry assembly, so
             ' CallerNamespace must be set before any notification.
             Type01 = Assembly.GetEntryAssembly.GetType(CallerNamespace & ".ProcessNotification")
@@ -153,7 +153,7 @@ Module Module1
             If Result = 0 And (LastResult = 0 Or LastResult = 3) Then Exit Function
             If Result = 0 And (LastResult = 1 Or LastResult = 2) Then Result = 3
             c = Assembly.GetEntryAssembly.GetTypes
-            myInstanceFlags = BindingFlags.InvokeMethod Or BindingFlags.Instance Or BindingFlags.Public
+            myInstanceFlags = BindingFlags.InvokeMethod Or BindingFlags.Static Or BindingFlags.Public
             Type01 = Assembly.GetEntryAssembly.GetType(CallerNamespace & ".Logging")
             myMethodInfo = Type01.GetMethod("Log2DB", myInstanceFlags)
             myObject = Nothing
@@ -183,7 +183,7 @@ Module Module1
         Dim Type01 As Type
         Try
             c = Assembly.GetEntryAssembly.GetTypes
-            myInstanceFlags = BindingFlags.InvokeMethod Or BindingFlags.Instance Or BindingFlags.Public
+            myInstanceFlags = BindingFlags.InvokeMethod Or BindingFlags.Static Or BindingFlags.Public
             Type01 = Assembly.GetEntryAssembly.GetType(CallerNamespace & ".Logging")
             myMethodInfo = Type01.GetMethod("LogRunCheckDateTime", myInstanceFlags)
             myObject = Nothing
@@ -206,7 +206,7 @@ Module Module1
         Dim c() As Type
         c = Assembly.GetEntryAssembly.GetTypes
         Dim myInstanceFlags As BindingFlags
-        myInstanceFlags = BindingFlags.InvokeMethod Or BindingFlags.Instance Or BindingFlags.Public
+        myInstanceFlags = BindingFlags.InvokeMethod Or BindingFlags.Static Or BindingFlags.Public
         Dim Type01 As Type
         Type01 = Assembly.GetEntryAssembly.GetType(CallerNamespace & ".Logging")
         Dim myMethodInfo As MethodInfo
@@ -425,11 +425,11 @@ Module Module1
             Dim t As Integer
             For t = 0 To OldCountUrl - 1
                 TempRegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\", True)
-                ' Registry value names are case-insensitive, so "URL" and "STATUSURL" match the
-                ' "Url" and "StatusUrl" values. DeleteValue throws when a value is absent, and the
-                ' outer handler then skips all remaining writes, CountUrl included.
-                TempRegistryKey.DeleteValue("URL" & t)
-                TempRegistryKey.DeleteValue("STATUSURL" & t)
+                ' The names are deleted in the case they are written in. DeleteValue throws when a
+                ' value is absent, and the outer handler then skips all remaining writes, CountUrl
+                ' included.
+                TempRegistryKey.DeleteValue("Url" & t)
+                TempRegistryKey.DeleteValue("StatusUrl" & t)
             Next
             WriteStringValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\CountUrl", counturl)
 
@@ -473,7 +473,7 @@ Module Module1
 
         Try
 
-            ' This request is never sent; it only supplies a Proxy object and holds credentials
+            ' This request is never sent; it only supplies the Proxy object, with its credentials,
             ' for the per-URL requests below.
             proxyreq = Net.WebRequest.Create("http://www.io.it")
 
@@ -492,14 +492,14 @@ Module Module1
                 ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyAddress", ProxyAdd)
                 ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyPort", ProxyAddAuth)
                 gurl = New Uri("http://" & ProxyAdd & ":" & ProxyAddAuth)
-                proxyreq.Proxy.GetProxy(gurl)
+                proxyreq.Proxy = New Net.WebProxy(gurl)
                 ' Only the presence of ProxyAuthenticated is tested, not its value; Import writes
                 ' that key only when Authenticated is "True".
                 If ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyAuthenticated", TempString) Then
                     ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyUser", UserName)
                     ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyPassword", UserPassword)
                     userauth = New Net.NetworkCredential(UserName, UserPassword)
-                    proxyreq.Credentials = userauth
+                    proxyreq.Proxy.Credentials = userauth
                 End If
             End If
 

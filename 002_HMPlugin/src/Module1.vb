@@ -115,7 +115,8 @@ Module Module1
       Dim objInstance As Object = Nothing
       Dim Args As Object = New Object()
 
-      Args = New Object(3) {}
+      ' The fifth argument, the trend field list, stays Nothing: this check has no extra fields.
+      Args = New Object(4) {}
       Args(0) = Hostname
       Args(1) = _Name
       Args(2) = Result
