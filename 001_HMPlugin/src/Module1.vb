@@ -424,7 +424,7 @@ Module Module1
             Dim TempRegistryKey As Microsoft.Win32.RegistryKey
             Dim t As Integer
             For t = 0 To OldCountUrl - 1
-                TempRegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\", True)
+                TempRegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("SOFTWARE\HealthMonitor\Check\" & CStr(_Name), True)
                 ' The names are deleted in the case they are written in. DeleteValue throws when a
                 ' value is absent, and the outer handler then skips all remaining writes, CountUrl
                 ' included.

@@ -18,7 +18,7 @@ Public Class proxyfrm
     Private Sub btn_save_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_save.Click
         If MsgBox("Do you want to save parameters ?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
             Try
-                Dim reg As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\HealthMonitor\Check\" & _Name & "\", True)
+                Dim reg As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\HealthMonitor\Check\" & _Name, True)
                 reg.DeleteValue("Proxy", False)
                 reg.DeleteValue("ProxyAddress", False)
                 reg.DeleteValue("ProxyPort", False)
