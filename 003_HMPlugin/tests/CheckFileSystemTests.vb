@@ -1,0 +1,164 @@
+Imports System.IO
+Imports HM_Plugin
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Each test starts from clean settings of the check, watching a new temporary folder, and records
+''' what the host's side prints.
+''' </summary>
+Public Class CheckFileSystemTests
+  Implements IDisposable
+
+  Private ReadOnly Plugin As HMPlugin
+  Private ReadOnly HostOutput As New StringWriter
+  Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "CheckFileSystem" & Guid.NewGuid().ToString("N"))
+  Private Const KeyPath As String = "HKLM\SOFTWARE\HealthMonitor\Check\CheckFileSystem\"
+
+  Public Sub New()
+    Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree("SOFTWARE\HealthMonitor\Check\CheckFileSystem", False)
+    Console.SetOut(HostOutput)
+    Plugin = New HMPlugin("HMPluginTests", False)
+    Directory.CreateDirectory(Path.Combine(Folder, "sub"))
+    Setting("Folders", Folder)
+  End Sub
+
+  Public Sub Dispose() Implements IDisposable.Dispose
+    Plugin.TimerStop()
+    Directory.Delete(Folder, True)
+    Console.SetOut(New StreamWriter(Console.OpenStandardOutput()) With {.AutoFlush = True})
+  End Sub
+
+  Private Sub Setting(ByVal Name As String, ByVal Value As String)
+    Module1.WriteStringValue(KeyPath & Name, Value)
+  End Sub
+
+  ' Starts the watchers as the host's start does, makes the changes, and runs the check once the
+  ' watchers have had time to report them.
+  Private Sub CheckAfter(ByVal Changes As Action, Optional ByVal interactive As Boolean = True)
+    Plugin.TimerStart()
+    Changes()
+    Threading.Thread.Sleep(1000)
+    Plugin.RunCheck(interactive)
+  End Sub
+
+  Private Function InFolder(ByVal Name As String) As String
+    Return Path.Combine(Folder, Name)
+  End Function
+
+  <Fact>
+  Public Sub CreatedChangedAndRenamedFilesAreReportedOnce()
+    File.WriteAllText(InFolder("changed.txt"), "before")
+    File.WriteAllText(InFolder("old.txt"), "")
+    CheckAfter(
+      Sub()
+        ' Mono's File.Move links and unlinks; mv renames.
+        Process.Start("mv", InFolder("old.txt") & " " & InFolder("renamed.txt")).WaitForExit()
+        File.WriteAllText(InFolder("created.txt"), "new")
+        File.AppendAllText(InFolder("changed.txt"), "after")
+      End Sub)
+    Dim Details As String = Plugin.GetLastStatusDetails()
+    Assert.Equal(2, Plugin.GetLastStatus())
+    Assert.Contains("Created: " & InFolder("created.txt"), Details)
+    Assert.Contains("Changed: " & InFolder("changed.txt"), Details)
+    Assert.Contains("Renamed: " & InFolder("old.txt") & " to " & InFolder("renamed.txt"), Details)
+    Plugin.RunCheck(True)
+    Assert.Equal(0, Plugin.GetLastStatus())
+    Assert.Equal("No changes found in the checked folders", Plugin.GetLastStatusDetails())
+  End Sub
+
+  <Fact>
+  Public Sub APatternSeesOnlyTheFilesItMatches()
+    Setting("FilePatterns", "*.txt")
+    CheckAfter(
+      Sub()
+        File.WriteAllText(InFolder("a.txt"), "")
+        File.WriteAllText(InFolder("b.log"), "")
+      End Sub)
+    Assert.Contains(InFolder("a.txt"), Plugin.GetLastStatusDetails())
+    Assert.DoesNotContain(InFolder("b.log"), Plugin.GetLastStatusDetails())
+  End Sub
+
+  <Fact>
+  Public Sub AChangeInASubfolderIsSeenOnlyWithIncludeSubdirectories()
+    Dim InSub As String = Path.Combine(Folder, "sub", "a.txt")
+    CheckAfter(Sub() File.WriteAllText(InSub, ""))
+    Assert.Equal(0, Plugin.GetLastStatus())
+    Setting("FileCheckIncludeSubdirectories", "True")
+    CheckAfter(Sub() File.WriteAllText(InSub, "again"))
+    Assert.Equal(2, Plugin.GetLastStatus())
+    Assert.Contains(InSub, Plugin.GetLastStatusDetails())
+  End Sub
+
+  <Fact>
+  Public Sub AChangeOfATypeNotTickedIsNotReported()
+    File.WriteAllText(InFolder("a.txt"), "before")
+    Setting("FileCheckLastWrite", "False")
+    CheckAfter(Sub() File.AppendAllText(InFolder("a.txt"), "after"))
+    Assert.Equal(0, Plugin.GetLastStatus())
+  End Sub
+
+  <Fact>
+  Public Sub RunNotifiesTheHostAndLogsOnlyWhenLoggingEnabled()
+    CheckAfter(Sub() File.WriteAllText(InFolder("a.txt"), ""), False)
+    Assert.Contains("ProcessNotificationEngine: " & Environment.MachineName & " CheckFileSystem result 2", HostOutput.ToString())
+    Assert.DoesNotContain("Log2DB", HostOutput.ToString())
+    Setting("LoggingEnabled", "True")
+    CheckAfter(Sub() File.WriteAllText(InFolder("b.txt"), ""), False)
+    Assert.Contains("Log2DB: " & Environment.MachineName & " CheckFileSystem result 2 fields" & vbNewLine & "Changes found", HostOutput.ToString())
+  End Sub
+
+  <Fact>
+  Public Sub WriteValuesThenReadValuesGivesBackEverySettingWithTheFoldersSorted()
+    Module1.ReadValues()
+    Module1.CheckEnabled = False
+    Module1.LoggingEnabled = True
+    Module1.Hostname = "files01"
+    Module1.FoldersArray = New String() {"/var", "/home", "/tmp"}
+    Module1.FilePatternsArray = New String() {"*.txt", "*.log"}
+    Module1.FileCheckAttributes = True
+    Module1.FileCheckCreationTime = True
+    Module1.FileCheckDirectoryName = False
+    Module1.FileCheckFileName = False
+    Module1.FileCheckLastAccess = True
+    Module1.FileCheckLastWrite = False
+    Module1.FileCheckSecurity = True
+    Module1.FileCheckSize = True
+    Module1.FileCheckIncludeSubdirectories = True
+    Module1.WriteValues()
+    Module1.FoldersArray = New String() {}
+    Module1.ReadValues()
+    Assert.Equal(600, Module1.CheckSeconds)
+    Assert.False(Module1.CheckEnabled)
+    Assert.True(Module1.LoggingEnabled)
+    Assert.Equal("files01", Module1.Hostname)
+    Assert.Equal(New String() {"/home", "/tmp", "/var"}, Module1.FoldersArray)
+    Assert.Equal(New String() {"*.txt", "*.log"}, Module1.FilePatternsArray)
+    Assert.Equal({True, True, False, False, True, False, True, True, True}, {Module1.FileCheckAttributes, Module1.FileCheckCreationTime, Module1.FileCheckDirectoryName, Module1.FileCheckFileName, Module1.FileCheckLastAccess, Module1.FileCheckLastWrite, Module1.FileCheckSecurity, Module1.FileCheckSize, Module1.FileCheckIncludeSubdirectories})
+  End Sub
+
+  <Fact>
+  Public Sub WindowTicksTheSavedFoldersListsThePatternsAndCollectsThem()
+    ' The tree's paths are TreeNode.FullPath strings: a drive's folder is the drive, "\" and its name.
+    Dim Root As String = Environment.GetLogicalDrives()(0)
+    Setting("Folders", Root & "\tmp")
+    Setting("FilePatterns", "*.txt;*.log")
+    Using Window As New FrmConfigure
+      Window.Show()
+      Dim Drive As TreeNode = Window.TreeViewFileSystem.Nodes(0)
+      Assert.Equal(Root, Drive.Text)
+      Assert.False(Drive.Checked)
+      Assert.True(Drive.Nodes.Cast(Of TreeNode)().Single(Function(Node) Node.Text = "tmp").Checked)
+      Assert.Equal(New Object() {"*.txt", "*.log"}, Window.ListBoxFilePattern.Items.Cast(Of Object)().ToArray())
+
+      Drive.Nodes.Cast(Of TreeNode)().Single(Function(Node) Node.Text = "etc").Checked = True
+      Window.ListBoxFilePattern.Items.Add("*.cfg")
+      Window.chkSize.Checked = True
+      Assert.True(Window.GetType().GetMethod("RetrieveValues", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Window, Nothing))
+      Assert.Equal(New String() {Root & "\etc", Root & "\tmp"}, Module1.FoldersArray)
+      Assert.Equal(New String() {"*.txt", "*.log", "*.cfg"}, Module1.FilePatternsArray)
+      Assert.True(Module1.FileCheckSize)
+    End Using
+  End Sub
+
+End Class
