@@ -1,43 +1,25 @@
 Imports HM_Plugin
 
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
-''' Each test starts from clean settings of the check and records what the host's side prints.
 ''' The URLs are served by listeners on 127.0.0.1 that the tests start.
 ''' </summary>
 Public Class CheckHttpTests
-  Implements IDisposable
+  Inherits CheckTest
 
-  Private ReadOnly Plugin As HMPlugin
-  Private ReadOnly HostOutput As New IO.StringWriter
   Private ReadOnly Listeners As New List(Of Net.Sockets.TcpListener)
-  Private Const KeyPath As String = "HKLM\SOFTWARE\HealthMonitor\Check\CheckHttp\"
 
   Public Sub New()
-    Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree("SOFTWARE\HealthMonitor\Check\CheckHttp", False)
-    Console.SetOut(HostOutput)
-    Plugin = New HMPlugin("HMPluginTests", False)
+    MyBase.New("CheckHttp")
     Module1.LastResult = 0
     Setting("Proxy", "None")
   End Sub
 
-  Public Sub Dispose() Implements IDisposable.Dispose
+  Public Overrides Sub Dispose()
     For Each Listener As Net.Sockets.TcpListener In Listeners
       Listener.Stop()
     Next
-    Console.SetOut(New IO.StreamWriter(Console.OpenStandardOutput()) With {.AutoFlush = True})
+    MyBase.Dispose()
   End Sub
-
-  Private Sub Setting(ByVal Name As String, ByVal Value As String)
-    Module1.WriteStringValue(KeyPath & Name, Value)
-  End Sub
-
-  Private Function Stored(ByVal Name As String) As String
-    Dim Value As String = Nothing
-    Module1.ReadValue(KeyPath & Name, Value)
-    Return Value
-  End Function
 
   ' Saves the URL list, each "url" or "url|False" for a disabled one, and reads the settings as
   ' the host's start does.

@@ -1,37 +1,14 @@
 Imports HM_Plugin
 
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
-''' Each test starts from clean settings of the check and records what the host's side prints.
+''' The disk-space check, on this machine's own disks.
 ''' </summary>
 Public Class CheckDiskTests
-  Implements IDisposable
-
-  Private ReadOnly Plugin As HMPlugin
-  Private ReadOnly HostOutput As New IO.StringWriter
-  Private Const KeyPath As String = "HKLM\SOFTWARE\HealthMonitor\Check\CheckDisk\"
+  Inherits CheckTest
 
   Public Sub New()
-    Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree("SOFTWARE\HealthMonitor\Check\CheckDisk", False)
-    Console.SetOut(HostOutput)
-    Plugin = New HMPlugin("HMPluginTests", False)
+    MyBase.New("CheckDisk")
   End Sub
-
-  Public Sub Dispose() Implements IDisposable.Dispose
-    Plugin.TimerStop()
-    Console.SetOut(New IO.StreamWriter(Console.OpenStandardOutput()) With {.AutoFlush = True})
-  End Sub
-
-  Private Sub Setting(ByVal Name As String, ByVal Value As String)
-    Module1.WriteStringValue(KeyPath & Name, Value)
-  End Sub
-
-  Private Function Stored(ByVal Name As String) As String
-    Dim Value As String = Nothing
-    Module1.ReadValue(KeyPath & Name, Value)
-    Return Value
-  End Function
 
   ' Reads the settings as the host's start does, leaving the timer stopped.
   Private Sub LoadSettings()

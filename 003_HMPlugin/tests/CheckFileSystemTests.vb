@@ -1,36 +1,24 @@
 Imports System.IO
 Imports HM_Plugin
 
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
-''' Each test starts from clean settings of the check, watching a new temporary folder, and records
-''' what the host's side prints.
+''' Each test watches a new temporary folder.
 ''' </summary>
 Public Class CheckFileSystemTests
-  Implements IDisposable
+  Inherits CheckTest
 
-  Private ReadOnly Plugin As HMPlugin
-  Private ReadOnly HostOutput As New StringWriter
   Private ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "CheckFileSystem" & Guid.NewGuid().ToString("N"))
-  Private Const KeyPath As String = "HKLM\SOFTWARE\HealthMonitor\Check\CheckFileSystem\"
 
   Public Sub New()
-    Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree("SOFTWARE\HealthMonitor\Check\CheckFileSystem", False)
-    Console.SetOut(HostOutput)
-    Plugin = New HMPlugin("HMPluginTests", False)
+    MyBase.New("CheckFileSystem")
     Directory.CreateDirectory(Path.Combine(Folder, "sub"))
     Setting("Folders", Folder)
   End Sub
 
-  Public Sub Dispose() Implements IDisposable.Dispose
-    Plugin.TimerStop()
+  Public Overrides Sub Dispose()
+    ' The watchers stop first, so that removing the folder is not seen by the next test.
+    MyBase.Dispose()
     Directory.Delete(Folder, True)
-    Console.SetOut(New StreamWriter(Console.OpenStandardOutput()) With {.AutoFlush = True})
-  End Sub
-
-  Private Sub Setting(ByVal Name As String, ByVal Value As String)
-    Module1.WriteStringValue(KeyPath & Name, Value)
   End Sub
 
   ' Starts the watchers as the host's start does, makes the changes, and runs the check once the
