@@ -12,8 +12,10 @@ Public MustInherit Class CheckTest
   Protected ReadOnly HostOutput As New IO.StringWriter
   Protected ReadOnly Plugin As New HMPlugin("HMPluginTests", False)
   Private ReadOnly KeyPath As String
+  Private ReadOnly CheckName As String
 
   Protected Sub New(ByVal CheckName As String)
+    Me.CheckName = CheckName
     Microsoft.Win32.Registry.LocalMachine.DeleteSubKeyTree("SOFTWARE\HealthMonitor\Check\" & CheckName, False)
     KeyPath = "HKLM\SOFTWARE\HealthMonitor\Check\" & CheckName & "\"
     Console.SetOut(HostOutput)
@@ -32,6 +34,13 @@ Public MustInherit Class CheckTest
     Dim Value As String = Nothing
     Module1.ReadValue(KeyPath & Name, Value)
     Return Value
+  End Function
+
+  ' A settings file holding the check's element with these elements, under another root.
+  Protected Function SettingsFile(ByVal FileName As String, ByVal Elements As String) As String
+    FileName = IO.Path.Combine(IO.Path.GetTempPath(), FileName)
+    IO.File.WriteAllText(FileName, "<Checks><" & CheckName & ">" & Elements & "</" & CheckName & "></Checks>")
+    Return FileName
   End Function
 
 End Class

@@ -167,17 +167,11 @@ Public Class CheckHttpTests
     Assert.Equal(2, Names.Count(Function(Name) Name.StartsWith("Url") Or Name.StartsWith("StatusUrl")))
   End Sub
 
-  Private Function SettingsFile(ByVal Elements As String) As String
-    Dim FileName As String = IO.Path.Combine(IO.Path.GetTempPath(), "CheckHttpSettings.xml")
-    IO.File.WriteAllText(FileName, "<Checks><CheckHttp>" & Elements & "</CheckHttp></Checks>")
-    Return FileName
-  End Function
-
   Private Const FullSettings As String = "<CheckSeconds>300</CheckSeconds><CheckEnabled>False</CheckEnabled><LoggingEnabled>True</LoggingEnabled><NotifyEnabled>True</NotifyEnabled><SMSNotifyEnable>False</SMSNotifyEnable><Hostname>web01</Hostname><CountUrl>2</CountUrl><Url0>http://a.test/</Url0><StatusUrl0>True</StatusUrl0><Url1>http://b.test:8080</Url1><StatusUrl1>False</StatusUrl1><Proxy>Manually</Proxy><ProxyAddress>127.0.0.1</ProxyAddress><ProxyPort>3128</ProxyPort><Authenticated>True</Authenticated><ProxyUser>monitor</ProxyUser><ProxyPassword>secret</ProxyPassword>"
 
   <Fact>
   Public Sub ImportOfAFullFileAppliesItAndExportGivesItBack()
-    Assert.True(Plugin.Import(SettingsFile(FullSettings)))
+    Assert.True(Plugin.Import(SettingsFile("CheckHttpFull.xml", FullSettings)))
     Assert.Equal("web01", Module1.Hostname)
     Assert.Equal("Manually", Stored("Proxy"))
     ' The host saves what was imported before it exports.
@@ -188,7 +182,7 @@ Public Class CheckHttpTests
   <Fact>
   Public Sub ImportOfAFileLackingAUrlChangesNothing()
     LoadSettings("http://a.test/")
-    Assert.False(Plugin.Import(SettingsFile(FullSettings.Replace("<Url1>http://b.test:8080</Url1>", ""))))
+    Assert.False(Plugin.Import(SettingsFile("CheckHttpIncomplete.xml", FullSettings.Replace("<Url1>http://b.test:8080</Url1>", ""))))
     Assert.Equal(1, Module1.counturl)
     Assert.Equal("http://a.test/", Module1.myurls(0).Url)
     Assert.Equal(Environment.MachineName, Module1.Hostname)

@@ -91,12 +91,6 @@ Public Class CheckDiskTests
     Assert.Equal("10", Stored("CheckThreshold"))
   End Sub
 
-  Private Function SettingsFile(ByVal Name As String, ByVal Elements As String) As String
-    Dim FileName As String = IO.Path.Combine(IO.Path.GetTempPath(), Name)
-    IO.File.WriteAllText(FileName, "<Checks><CheckDisk>" & Elements & "</CheckDisk></Checks>")
-    Return FileName
-  End Function
-
   Private Const GoodSettings As String = "<CheckSeconds>300</CheckSeconds><CheckEnabled>False</CheckEnabled><LoggingEnabled>True</LoggingEnabled><Hostname>localhost</Hostname><CheckType>Megabyte</CheckType><CheckThreshold>512</CheckThreshold>"
 
   <Fact>
