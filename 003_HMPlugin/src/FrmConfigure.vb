@@ -143,6 +143,9 @@ Public Class FrmConfigure
                 For CountPatterns = 0 To pattern - 1
                     FilePatternsArray(CountPatterns) = ListBoxFilePattern.Items.Item(CountPatterns)
                 Next
+            Else
+                ' An emptied list saves no patterns, so that Remove All is kept.
+                FilePatternsArray = New String() {}
             End If
 
             FileCheckAttributes = chkAttributes.Checked

@@ -30,6 +30,11 @@ Public Class CheckFileSystemTests
     Plugin.RunCheck(interactive)
   End Sub
 
+  ' The window's own RetrieveValues, which Save and the closing prompt's Yes run before WriteValues.
+  Private Function RetrieveValues(ByVal Window As FrmConfigure) As Boolean
+    Return Window.GetType().GetMethod("RetrieveValues", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Window, Nothing)
+  End Function
+
   Private Function InFolder(ByVal Name As String) As String
     Return Path.Combine(Folder, Name)
   End Function
@@ -142,10 +147,31 @@ Public Class CheckFileSystemTests
       Drive.Nodes.Cast(Of TreeNode)().Single(Function(Node) Node.Text = "etc").Checked = True
       Window.ListBoxFilePattern.Items.Add("*.cfg")
       Window.chkSize.Checked = True
-      Assert.True(Window.GetType().GetMethod("RetrieveValues", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Window, Nothing))
+      Assert.True(RetrieveValues(Window))
       Assert.Equal(New String() {Root & "\etc", Root & "\tmp"}, Module1.FoldersArray)
       Assert.Equal(New String() {"*.txt", "*.log", "*.cfg"}, Module1.FilePatternsArray)
       Assert.True(Module1.FileCheckSize)
+    End Using
+  End Sub
+
+  <Fact>
+  Public Sub RemoveAndRemoveAllLieInFrontOfTheirGroupAndTakeThePatternsOff()
+    Setting("FilePatterns", "*.txt;*.log")
+    Using Window As New FrmConfigure
+      Window.Show()
+      Dim GroupIndex As Integer = Window.Controls.GetChildIndex(Window.grpFilePatterns)
+      Assert.InRange(Window.Controls.GetChildIndex(Window.ButtonRemoveFilePattern), 0, GroupIndex - 1)
+      Assert.InRange(Window.Controls.GetChildIndex(Window.ButtonRemoveAllFilePattern), 0, GroupIndex - 1)
+
+      Window.ListBoxFilePattern.SelectedItem = "*.log"
+      Window.ButtonRemoveFilePattern.PerformClick()
+      Assert.True(RetrieveValues(Window))
+      Assert.Equal(New String() {"*.txt"}, Module1.FilePatternsArray)
+
+      Window.ButtonRemoveAllFilePattern.PerformClick()
+      Assert.Empty(Window.ListBoxFilePattern.Items)
+      Assert.True(RetrieveValues(Window))
+      Assert.Empty(Module1.FilePatternsArray)
     End Using
   End Sub
 
