@@ -36,6 +36,12 @@ Public MustInherit Class CheckTest
     Return Value
   End Function
 
+  ' The settings window's own RetrieveValues, which its Save and the closing prompt's Yes run
+  ' before WriteValues.
+  Protected Function RetrieveValues(ByVal Window As Object) As Boolean
+    Return Window.GetType().GetMethod("RetrieveValues", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Window, Nothing)
+  End Function
+
   ' A settings file holding the check's element with these elements, under another root.
   Protected Function SettingsFile(ByVal FileName As String, ByVal Elements As String) As String
     FileName = IO.Path.Combine(IO.Path.GetTempPath(), FileName)

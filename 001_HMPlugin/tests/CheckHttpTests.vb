@@ -206,7 +206,7 @@ Public Class CheckHttpTests
 
   Private Sub Save(ByVal Window As FrmConfigure)
     ' As the window's Closing does when the answer is Yes, without its MsgBox.
-    If Window.GetType().GetMethod("RetrieveValues", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Window, Nothing) Then Module1.WriteValues()
+    If RetrieveValues(Window) Then Module1.WriteValues()
   End Sub
 
   <Fact>

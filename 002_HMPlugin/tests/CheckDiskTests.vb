@@ -96,6 +96,11 @@ Public Class CheckDiskTests
   <Fact>
   Public Sub ImportOfAGoodFileAppliesTheSixSettings()
     Assert.True(Plugin.Import(SettingsFile("CheckDiskGood.xml", GoodSettings)))
+    AssertGoodSettingsApplied()
+  End Sub
+
+  ' The six values of GoodSettings.
+  Private Sub AssertGoodSettingsApplied()
     Assert.Equal(300, Module1.CheckSeconds)
     Assert.False(Module1.CheckEnabled)
     Assert.True(Module1.LoggingEnabled)
@@ -124,11 +129,7 @@ Public Class CheckDiskTests
     Doc.Save(FileName)
     LoadSettings()
     Assert.True(Plugin.Import(FileName))
-    Assert.Equal(300, Module1.CheckSeconds)
-    Assert.True(Module1.LoggingEnabled)
-    Assert.Equal("localhost", Module1.Hostname)
-    Assert.Equal("Megabyte", Module1.CheckType)
-    Assert.Equal(512.0, Module1.CheckThreshold)
+    AssertGoodSettingsApplied()
   End Sub
 
   <Fact>

@@ -30,11 +30,6 @@ Public Class CheckFileSystemTests
     Plugin.RunCheck(interactive)
   End Sub
 
-  ' The window's own RetrieveValues, which Save and the closing prompt's Yes run before WriteValues.
-  Private Function RetrieveValues(ByVal Window As FrmConfigure) As Boolean
-    Return Window.GetType().GetMethod("RetrieveValues", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Window, Nothing)
-  End Function
-
   Private Function InFolder(ByVal Name As String) As String
     Return Path.Combine(Folder, Name)
   End Function
