@@ -38,7 +38,7 @@ Partial Class AddURL
         'PortNumber
         '
         Me.PortNumber.Location = New System.Drawing.Point(288, 24)
-        Me.PortNumber.Maximum = New Decimal(New Integer() {65536, 0, 0, 0})
+        Me.PortNumber.Maximum = New Decimal(New Integer() {65535, 0, 0, 0})
         Me.PortNumber.Name = "PortNumber"
         Me.PortNumber.Size = New System.Drawing.Size(48, 20)
         Me.PortNumber.TabIndex = 1

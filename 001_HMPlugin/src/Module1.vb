@@ -282,6 +282,22 @@ Module Module1
         Return Returnvalue
     End Function
 
+    ' The proxy password is kept encrypted for the current user (DPAPI), as text in Base64, and
+    ' ReadPasswordValue gives it back in plain text; a value saved in plain text before does not
+    ' decrypt and is given back as it is.
+    Public Function WritePasswordValue(ByVal KeyName As String, ByVal KeyValue As String) As Boolean
+        Return WriteStringValue(KeyName, Convert.ToBase64String(Security.Cryptography.ProtectedData.Protect(Text.Encoding.UTF8.GetBytes(KeyValue), Nothing, Security.Cryptography.DataProtectionScope.CurrentUser)))
+    End Function
+
+    Public Function ReadPasswordValue(ByVal KeyName As String, ByRef KeyValue As String) As Boolean
+        Dim Returnvalue As Boolean = ReadValue(KeyName, KeyValue)
+        Try
+            If Returnvalue Then KeyValue = Text.Encoding.UTF8.GetString(Security.Cryptography.ProtectedData.Unprotect(Convert.FromBase64String(KeyValue), Nothing, Security.Cryptography.DataProtectionScope.CurrentUser))
+        Catch
+        End Try
+        Return Returnvalue
+    End Function
+
     Private Function SearchParameter(ByVal Doc As XmlDocument, ByVal ParameterName As String) As String
         Try
             ' The path matches the parameter under an element named after this check at any depth;
@@ -430,6 +446,7 @@ Module Module1
                 ' included.
                 TempRegistryKey.DeleteValue("Url" & t)
                 TempRegistryKey.DeleteValue("StatusUrl" & t)
+                TempRegistryKey.Close()
             Next
             WriteStringValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\CountUrl", counturl)
 
@@ -470,6 +487,9 @@ Module Module1
         Dim UserName As String
         Dim UserPassword As String
         Dim TempString As String
+        ' Each run has its own response, so that a timer run and a check from the window at the
+        ' same time close only their own.
+        Dim respcheckURL As Net.WebResponse
 
         Try
 
@@ -497,7 +517,7 @@ Module Module1
                 ' that key only when Authenticated is "True".
                 If ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyAuthenticated", TempString) Then
                     ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyUser", UserName)
-                    ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyPassword", UserPassword)
+                    ReadPasswordValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyPassword", UserPassword)
                     userauth = New Net.NetworkCredential(UserName, UserPassword)
                     proxyreq.Proxy.Credentials = userauth
                 End If
@@ -558,41 +578,42 @@ Module Module1
                 TempString = "All url to check are disabled"
             End If
 
-
-            ' An interactive run sends no notification and writes nothing to the database, but it
-            ' still updates LastResult and the status keys below.
-            If interactive = False Then
-                If SMSNotifyEnable = True Then
-                    Notify(Result, TempString, True)
-                End If
-
-                If NotifyEnabled = True Then
-                    Notify(Result, TempString)
-                End If
-
-                ' Result 0 is passed to Log2DB only after a failure, where Log2DB turns it into 3.
-                If LoggingEnabled = True And Result = 0 And (LastResult = 1 Or LastResult = 2) Then
-                    Log2DB(Result, TempString)
-                End If
-                If LoggingEnabled = True Then
-                    LogRunCheckDateTime(Result)
-                End If
-            End If
-            ' LastTime and LastResult are updated only after Notify and Log2DB have run, because
-            ' both pass the previous result and time on to the host; moving these lines up would
-            ' make every notification compare a result with itself.
-            LastTime = Now()
-            LastResult = Result
-            WriteStringValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\GetLastStatus", CStr(Result))
-            WriteStringValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\GetLastStatusDetails", TempString)
-            WriteStringValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\GetLastCheckTime", Now().ToString(myDTFI))
-
         Catch ex As Exception
+            ' An error, such as a proxy address that is no host name, is reported below as a
+            ' failed check.
             Result = 2
             TempString = "Error performing check"
             Log(ex.ToString)
 
         End Try
+
+        ' An interactive run sends no notification and writes nothing to the database, but it
+        ' still updates LastResult and the status keys below.
+        If interactive = False Then
+            If SMSNotifyEnable = True Then
+                Notify(Result, TempString, True)
+            End If
+
+            If NotifyEnabled = True Then
+                Notify(Result, TempString)
+            End If
+
+            ' Result 0 is passed to Log2DB only after a failure, where Log2DB turns it into 3.
+            If LoggingEnabled = True And Result = 0 And (LastResult = 1 Or LastResult = 2) Then
+                Log2DB(Result, TempString)
+            End If
+            If LoggingEnabled = True Then
+                LogRunCheckDateTime(Result)
+            End If
+        End If
+        ' LastTime and LastResult are updated only after Notify and Log2DB have run, because
+        ' both pass the previous result and time on to the host; moving these lines up would
+        ' make every notification compare a result with itself.
+        LastTime = Now()
+        LastResult = Result
+        WriteStringValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\GetLastStatus", CStr(Result))
+        WriteStringValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\GetLastStatusDetails", TempString)
+        WriteStringValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\GetLastCheckTime", Now().ToString(myDTFI))
     End Sub
 
     Public Function Import(ByVal FileName As String, Optional ByVal Simulate As Boolean = False) As Boolean
@@ -615,6 +636,9 @@ Module Module1
                 ParError = True
             Else
                 Try
+                    ' myurls holds 16 URLs: a larger count is an error, as a count that is no
+                    ' number is.
+                    If CInt(s) > myurls.Length Then ParError = True
                     ' The URL entries are checked only up to the stated CountUrl; extra UrlN
                     ' elements in the file are ignored.
                     For i = 0 To CDbl(SearchParameter(doc, "CountUrl") - 1)
@@ -622,6 +646,7 @@ Module Module1
                         s = SearchParameter(doc, "StatusUrl" & CStr(i)) : If s = "**Error**" Then ParError = True
                     Next
                 Catch ex As Exception
+                    ParError = True
                     If Simulate = False Then
                         Log(ex.ToString)
                     Else
@@ -694,7 +719,7 @@ Module Module1
                         If SearchParameter(doc, "Authenticated") = "True" Then
                             WriteStringValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyAuthenticated", SearchParameter(doc, "Authenticated"))
                             WriteStringValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyUser", SearchParameter(doc, "ProxyUser"))
-                            WriteStringValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyPassword", SearchParameter(doc, "ProxyPassword"))
+                            WritePasswordValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyPassword", SearchParameter(doc, "ProxyPassword"))
                         End If
 
                     End If
@@ -768,7 +793,7 @@ Module Module1
                 If ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyAuthenticated", TempString4) Then
                     CreateAppendElement(root, "Authenticated", TempString4)
                     If ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyUser", TempString3) Then CreateAppendElement(root, "ProxyUser", TempString3)
-                    If ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyPassword", TempString) Then CreateAppendElement(root, "ProxyPassword", TempString)
+                    If ReadPasswordValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyPassword", TempString) Then CreateAppendElement(root, "ProxyPassword", TempString)
                 End If
             End If
 

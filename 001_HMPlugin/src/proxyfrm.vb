@@ -18,13 +18,14 @@ Public Class proxyfrm
     Private Sub btn_save_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_save.Click
         If MsgBox("Do you want to save parameters ?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
             Try
-                Dim reg As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\HealthMonitor\Check\" & _Name, True)
-                reg.DeleteValue("Proxy", False)
-                reg.DeleteValue("ProxyAddress", False)
-                reg.DeleteValue("ProxyPort", False)
-                reg.DeleteValue("ProxyUser", False)
-                reg.DeleteValue("ProxyPassword", False)
-                reg.DeleteValue("ProxyAuthenticated", False)
+                Using reg As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\HealthMonitor\Check\" & _Name, True)
+                    reg.DeleteValue("Proxy", False)
+                    reg.DeleteValue("ProxyAddress", False)
+                    reg.DeleteValue("ProxyPort", False)
+                    reg.DeleteValue("ProxyUser", False)
+                    reg.DeleteValue("ProxyPassword", False)
+                    reg.DeleteValue("ProxyAuthenticated", False)
+                End Using
 
                 If RB_None.Checked = True Then
                     WriteStringValue("HKLM\SOFTWARE\HealthMonitor\Check\" & _Name & "\Proxy", RB_None.Text)
@@ -39,7 +40,7 @@ Public Class proxyfrm
                     WriteStringValue("HKLM\SOFTWARE\HealthMonitor\Check\" & _Name & "\ProxyPort", Port.Text)
                     If chkbox_auth.Checked = True Then
                         WriteStringValue("HKLM\SOFTWARE\HealthMonitor\Check\" & _Name & "\ProxyUser", Username.Text)
-                        WriteStringValue("HKLM\SOFTWARE\HealthMonitor\Check\" & _Name & "\ProxyPassword", Password.Text)
+                        WritePasswordValue("HKLM\SOFTWARE\HealthMonitor\Check\" & _Name & "\ProxyPassword", Password.Text)
                         WriteStringValue("HKLM\SOFTWARE\HealthMonitor\Check\" & _Name & "\ProxyAuthenticated", CStr(chkbox_auth.Checked))
                     End If
                 End If
@@ -84,7 +85,7 @@ Public Class proxyfrm
                 If Not ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & _Name & "\ProxyUser", Username.Text) Then
                     Username.Text = ""
                 End If
-                If Not ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & _Name & "\ProxyPassword", Password.Text) Then
+                If Not ReadPasswordValue("HKLM\SOFTWARE\HealthMonitor\Check\" & _Name & "\ProxyPassword", Password.Text) Then
                     Password.Text = ""
                 End If
             End If

@@ -146,11 +146,24 @@ Public Class CheckHttpTests
     Setting("ProxyPort", CStr(Proxy.Port))
     Setting("ProxyAuthenticated", "True")
     Setting("ProxyUser", "monitor")
-    Setting("ProxyPassword", "secret")
+    Module1.WritePasswordValue("HKLM\SOFTWARE\HealthMonitor\Check\CheckHttp\ProxyPassword", "secret")
     LoadSettings("http://healthmonitor.test/")
     Plugin.RunCheck(True)
     Assert.Equal(0, Plugin.GetLastStatus())
     Assert.StartsWith("GET http://healthmonitor.test/ HTTP/1.1", Heads(Heads.Count - 1))
+  End Sub
+
+  <Fact>
+  Public Sub RunWithAProxyAddressThatIsNoHostNameReportsAndNotifiesAFailedCheck()
+    Setting("Proxy", "Manually")
+    Setting("ProxyAddress", "no host")
+    Setting("ProxyPort", "3128")
+    Setting("NotifyEnabled", "True")
+    LoadSettings(Serve())
+    Plugin.RunCheck(False)
+    Assert.Equal(2, Plugin.GetLastStatus())
+    Assert.Equal("Error performing check", Plugin.GetLastStatusDetails())
+    Assert.Contains("ProcessNotificationEngine: " & Environment.MachineName & " CheckHttp result 2", HostOutput.ToString())
   End Sub
 
   <Fact>
@@ -174,6 +187,7 @@ Public Class CheckHttpTests
     Assert.True(Plugin.Import(SettingsFile("CheckHttpFull.xml", FullSettings)))
     Assert.Equal("web01", Module1.Hostname)
     Assert.Equal("Manually", Stored("Proxy"))
+    Assert.NotEqual("secret", Stored("ProxyPassword"))
     ' The host saves what was imported before it exports.
     Module1.WriteValues()
     Assert.Equal("<CheckHttp>" & FullSettings & "</CheckHttp>", Plugin.Export().OuterXml)
