@@ -57,14 +57,19 @@ Public Class FrmConfigure
 
     ''' <summary>
     ''' Reloading two levels deep gives each child its own children, so it shows an expand sign
-    ''' before it is opened. An IOException stops the reload with whatever nodes were already added.
+    ''' before it is opened. A node is loaded on its first expand only, so that the ticks made
+    ''' under it since are kept when it is expanded again. An IOException stops the reload with
+    ''' whatever nodes were already added.
     ''' </summary>
     Private Sub TreeViewFileSystem_BeforeExpand(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewCancelEventArgs) Handles TreeViewFileSystem.BeforeExpand
         Dim di As DirectoryInfo
         Try
-            di = New DirectoryInfo(e.Node.FullPath)
-            e.Node.Nodes.Clear()
-            AddFolderNode(di, e.Node, 2)
+            If e.Node.Tag Is Nothing Then
+                di = New DirectoryInfo(e.Node.FullPath)
+                e.Node.Nodes.Clear()
+                AddFolderNode(di, e.Node, 2)
+                e.Node.Tag = "Loaded"
+            End If
         Catch ex As IOException
 
         End Try
@@ -82,14 +87,19 @@ Public Class FrmConfigure
 
     ''' <summary>
     ''' level is the number of folder levels still to load; 0 adds nothing. The excluded folder name
-    ''' must match exactly, including case.
+    ''' must match exactly, including case. A folder that may not be read shows no subfolders.
     ''' </summary>
     Public Sub AddFolderNode(ByVal f As DirectoryInfo, ByRef parent As TreeNode, ByVal level As Integer)
         Dim d As DirectoryInfo
         Dim t As TreeNode
 
         If level > 0 Then
-            Dim subdirs() As DirectoryInfo = f.GetDirectories
+            Dim subdirs() As DirectoryInfo
+            Try
+                subdirs = f.GetDirectories
+            Catch ex As UnauthorizedAccessException
+                Exit Sub
+            End Try
             For Each d In subdirs
                 If d.Name <> "System Volume Information" Then
                     t = New TreeNode
@@ -135,6 +145,9 @@ Public Class FrmConfigure
             If ConsideredFolders <> "" Then
                 ConsideredFolders = ConsideredFolders.Remove(ConsideredFolders.Length - 1, 1)
                 FoldersArray = ConsideredFolders.Split(Folders)
+            Else
+                ' No ticked folder saves no folders, so that unticking them all is kept.
+                FoldersArray = New String() {}
             End If
 
             pattern = ListBoxFilePattern.Items.Count

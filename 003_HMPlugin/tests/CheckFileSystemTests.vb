@@ -150,6 +150,24 @@ Public Class CheckFileSystemTests
   End Sub
 
   <Fact>
+  Public Sub WindowKeepsTheTicksUnderAFolderOpenedAgainAndSavesNoFolderWhenNoneIsTicked()
+    Using Window As New FrmConfigure
+      Window.Show()
+      Dim Drive As TreeNode = Window.TreeViewFileSystem.Nodes(0)
+      Drive.Expand()
+      Drive.Nodes.Cast(Of TreeNode)().Single(Function(Node) Node.Text = "etc").Checked = True
+      Drive.Collapse()
+      Drive.Expand()
+      Dim Etc As TreeNode = Drive.Nodes.Cast(Of TreeNode)().Single(Function(Node) Node.Text = "etc")
+      Assert.True(Etc.Checked)
+
+      Etc.Checked = False
+      Assert.True(RetrieveValues(Window))
+      Assert.Empty(Module1.FoldersArray)
+    End Using
+  End Sub
+
+  <Fact>
   Public Sub RemoveAndRemoveAllLieInFrontOfTheirGroupAndTakeThePatternsOff()
     Setting("FilePatterns", "*.txt;*.log")
     Using Window As New FrmConfigure
