@@ -28,7 +28,6 @@ Module Module1
     ' Specific variables
     Dim webserver As String = ""
     Public myurls(15) As Url2check
-    Public respcheckURL As Net.WebResponse
     Public counturl As Integer
 
     Public Function CheckIcon() As Drawing.Image
