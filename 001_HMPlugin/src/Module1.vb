@@ -87,7 +87,7 @@ Module Module1
 
     Public Sub GetHostname()
         Try
-            Hostname = System.Environment.MachineName.ToString
+            Hostname = System.Environment.MachineName
         Catch ex As Exception
             Log(ex.ToString)
         End Try
@@ -97,30 +97,27 @@ Module Module1
         Dim s As String
         s = ""
         ' This reads the machine-wide HostName key, not the per-check Hostname value.
-        If ReadValue("HKLM\SOFTWARE\HealthMonitor\HostName", s) = False Then s = System.Environment.MachineName.ToString
+        If ReadValue("HKLM\SOFTWARE\HealthMonitor\HostName", s) = False Then s = System.Environment.MachineName
         Return s
     End Function
 
     Public Function Notify(ByVal Result As Integer, ByVal MessageString As String, Optional ByVal SMSNotify As Boolean = False)
         Dim myInstanceFlags As BindingFlags
-        Dim c() As Type
         Dim myMethodInfo As MethodInfo
         Dim myParameters As Object
         Dim myObject As Object
-        Dim Type01 As Type
+        Dim HostType As Type
         Try
-            c = Assembly.GetEntryAssembly.GetTypes
             myInstanceFlags = BindingFlags.InvokeMethod Or BindingFlags.Static Or BindingFlags.Public
             ' The host's notification class is found by name in the entry assembly, so
             ' CallerNamespace must be set before any notification.
-            Type01 = Assembly.GetEntryAssembly.GetType(CallerNamespace & ".ProcessNotification")
+            HostType = Assembly.GetEntryAssembly.GetType(CallerNamespace & ".ProcessNotification")
             If SMSNotify = True Then
-                myMethodInfo = Type01.GetMethod("ProcessNotificationEngineSMS", myInstanceFlags)
+                myMethodInfo = HostType.GetMethod("ProcessNotificationEngineSMS", myInstanceFlags)
             Else
-                myMethodInfo = Type01.GetMethod("ProcessNotificationEngine", myInstanceFlags)
+                myMethodInfo = HostType.GetMethod("ProcessNotificationEngine", myInstanceFlags)
             End If
             myObject = Nothing
-            myParameters = New Object
             ' Seven arguments, passed in the order the host method expects: host, check name, new
             ' result, previous result, previous time, message and a final False.
             ReDim myParameters(6)
@@ -143,25 +140,22 @@ Module Module1
         Dim myFieldList(0, 2) As String 'String(bound) To bound column on trend table, String(bound) for event
         Dim myParameters As Object
         Dim myObject As Object
-        Dim Type01 As Type
-        Dim c() As Type
+        Dim HostType As Type
         Try
             ' An OK result is logged only as a recovery: after OK (0) or recovered (3) nothing is
             ' written, and after a failure (1 or 2) it is rewritten as 3, so the trend shows one
             ' recovery row instead of a row for every healthy check.
             If Result = 0 And (LastResult = 0 Or LastResult = 3) Then Exit Function
             If Result = 0 And (LastResult = 1 Or LastResult = 2) Then Result = 3
-            c = Assembly.GetEntryAssembly.GetTypes
             myInstanceFlags = BindingFlags.InvokeMethod Or BindingFlags.Static Or BindingFlags.Public
-            Type01 = Assembly.GetEntryAssembly.GetType(CallerNamespace & ".Logging")
-            myMethodInfo = Type01.GetMethod("Log2DB", myInstanceFlags)
+            HostType = Assembly.GetEntryAssembly.GetType(CallerNamespace & ".Logging")
+            myMethodInfo = HostType.GetMethod("Log2DB", myInstanceFlags)
             myObject = Nothing
             ' Column name, type and value of the extra trend field; it is passed as one argument,
             ' not counted among the other parameters.
             myFieldList(0, 0) = "WebServer" 'Do not count this column into myParameters
             myFieldList(0, 1) = "String255"
             myFieldList(0, 2) = webserver
-            myParameters = New Object
             ReDim myParameters(4)
             myParameters(0) = Hostname
             myParameters(1) = _Name
@@ -175,18 +169,15 @@ Module Module1
     End Function
     Public Function LogRunCheckDateTime(ByVal Result As Integer)
         Dim myInstanceFlags As BindingFlags
-        Dim c() As Type
         Dim myMethodInfo As MethodInfo
         Dim myParameters As Object
         Dim myObject As Object
-        Dim Type01 As Type
+        Dim HostType As Type
         Try
-            c = Assembly.GetEntryAssembly.GetTypes
             myInstanceFlags = BindingFlags.InvokeMethod Or BindingFlags.Static Or BindingFlags.Public
-            Type01 = Assembly.GetEntryAssembly.GetType(CallerNamespace & ".Logging")
-            myMethodInfo = Type01.GetMethod("LogRunCheckDateTime", myInstanceFlags)
+            HostType = Assembly.GetEntryAssembly.GetType(CallerNamespace & ".Logging")
+            myMethodInfo = HostType.GetMethod("LogRunCheckDateTime", myInstanceFlags)
             myObject = Nothing
-            myParameters = New Object
             ReDim myParameters(3)
             myParameters(0) = Hostname
             myParameters(1) = _Name
@@ -202,17 +193,14 @@ Module Module1
     ''' caller, often from inside its Catch block.
     ''' </summary>
     Public Function Log(ByVal messagestring As String)
-        Dim c() As Type
-        c = Assembly.GetEntryAssembly.GetTypes
         Dim myInstanceFlags As BindingFlags
         myInstanceFlags = BindingFlags.InvokeMethod Or BindingFlags.Static Or BindingFlags.Public
-        Dim Type01 As Type
-        Type01 = Assembly.GetEntryAssembly.GetType(CallerNamespace & ".Logging")
+        Dim HostType As Type
+        HostType = Assembly.GetEntryAssembly.GetType(CallerNamespace & ".Logging")
         Dim myMethodInfo As MethodInfo
-        myMethodInfo = Type01.GetMethod("TextFileLogging", myInstanceFlags)
+        myMethodInfo = HostType.GetMethod("TextFileLogging", myInstanceFlags)
         Dim myObject As Object
         Dim myParameters As Object
-        myParameters = New Object
         myObject = Nothing
         ReDim myParameters(0)
         myParameters(0) = "[" & _Name & "] " & messagestring
@@ -321,7 +309,7 @@ Module Module1
             Next
             If stringone <> "" Then
                 stringone = stringone.Remove(stringone.Length - 1, 1)
-                Return stringone.Split(CType(";", Char))
+                Return stringone.Split(";"c)
             Else
                 Return CType(Array.CreateInstance(GetType(String), 0), String())
             End If
@@ -343,13 +331,13 @@ Module Module1
     Public Sub ReadValues()
         ' Read all preferences keys, if a key is missing then write it with the reference values
         Try
-            ' WriteDefaultValue becomes False when any setting was missing; that is what triggers
+            ' FullyLoadedParams becomes False when any setting was missing; that is what triggers
             ' the write-back below.
-            Dim WriteDefaultValue As Boolean = True, TempString As String
+            Dim FullyLoadedParams As Boolean = True, TempString As String
             If _VerboseLogging = True Then Log("Reading Values")
             If ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\CheckSeconds", TempString) = False Then
                 CheckSeconds = 600
-                WriteDefaultValue = False
+                FullyLoadedParams = False
             Else
                 ' Registry values are strings; the assignments convert them, so "600" becomes 600
                 ' and "True" becomes True, and text that does not convert throws into the outer
@@ -358,25 +346,25 @@ Module Module1
             End If
             If ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\CheckEnabled", TempString) = False Then
                 CheckEnabled = False
-                WriteDefaultValue = False
+                FullyLoadedParams = False
             Else
                 CheckEnabled = TempString
             End If
             If ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\LoggingEnabled", TempString) = False Then
                 LoggingEnabled = False
-                WriteDefaultValue = False
+                FullyLoadedParams = False
             Else
                 LoggingEnabled = TempString
             End If
             If ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\NotifyEnabled", TempString) = False Then
                 NotifyEnabled = False
-                WriteDefaultValue = False
+                FullyLoadedParams = False
             Else
                 NotifyEnabled = TempString
             End If
             If ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\SMSNotifyEnable", TempString) = False Then
                 SMSNotifyEnable = False
-                WriteDefaultValue = False
+                FullyLoadedParams = False
             Else
                 SMSNotifyEnable = TempString
             End If
@@ -384,7 +372,7 @@ Module Module1
             ' used and then saved.
             If ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\Hostname", Hostname) = False Then
                 GetHostname()
-                WriteDefaultValue = False
+                FullyLoadedParams = False
             End If
 
             ' A missing CountUrl means an empty list and does not on its own cause a write-back.
@@ -402,7 +390,7 @@ Module Module1
                 Next
             End If
 
-            If WriteDefaultValue = False Then
+            If FullyLoadedParams = False Then
                 If _VerboseLogging = True Then Log("Some parameters weren't readed correctly, I set it to the default values and saved")
                 WriteValues()
             End If
@@ -471,18 +459,18 @@ Module Module1
     Public Sub RunCheck(Optional ByVal interactive As Boolean = False)
         Dim urlconn As Net.WebRequest
         Dim proxyreq As Net.WebRequest
-        Dim gurl As Uri
+        Dim ProxyUri As Uri
         Dim userauth As Net.NetworkCredential
         Dim Result As Integer
         Dim fail As String
         Dim ok As String
         Dim i As Integer
-        Dim okcount As Integer
+        Dim enabledcount As Integer
         Dim failurl As Integer
-        Dim TempString2 As String
+        Dim ProxySetting As String
 
-        Dim ProxyAdd As String
-        Dim ProxyAddAuth As String
+        Dim ProxyAddress As String
+        Dim ProxyPort As String
         Dim UserName As String
         Dim UserPassword As String
         Dim TempString As String
@@ -497,21 +485,21 @@ Module Module1
             proxyreq = Net.WebRequest.Create("http://www.io.it")
 
             'read null proxy
-            ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\Proxy", TempString2)
+            ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\Proxy", ProxySetting)
 
             ' The empty proxy makes every request below connect directly; "Browser Settings" keeps
             ' the default proxy of the request.
-            If TempString2 = "None" Then proxyreq.Proxy = Net.GlobalProxySelection.GetEmptyWebProxy
+            If ProxySetting = "None" Then proxyreq.Proxy = Net.GlobalProxySelection.GetEmptyWebProxy
 
 
-            If TempString2 = "Browser Settings" Then
+            If ProxySetting = "Browser Settings" Then
                 'Caso il default all'cazzo
             End If
-            If TempString2 = "Manually" Then ' read parameters for Manual Proxy
-                ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyAddress", ProxyAdd)
-                ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyPort", ProxyAddAuth)
-                gurl = New Uri("http://" & ProxyAdd & ":" & ProxyAddAuth)
-                proxyreq.Proxy = New Net.WebProxy(gurl)
+            If ProxySetting = "Manually" Then ' read parameters for Manual Proxy
+                ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyAddress", ProxyAddress)
+                ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyPort", ProxyPort)
+                ProxyUri = New Uri("http://" & ProxyAddress & ":" & ProxyPort)
+                proxyreq.Proxy = New Net.WebProxy(ProxyUri)
                 ' Only the presence of ProxyAuthenticated is tested, not its value; Import writes
                 ' that key only when Authenticated is "True".
                 If ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyAuthenticated", TempString) Then
@@ -528,10 +516,9 @@ Module Module1
                     Try
 
 
-                        ' okcount counts enabled URLs tried, not successes; with 3 enabled URLs of
-                        ' which 1 fails, okcount is 3 and failurl is 1, which gives Result 1
-                        ' below.
-                        okcount = okcount + 1
+                        ' With 3 enabled URLs of which 1 fails, enabledcount is 3 and failurl is
+                        ' 1, which gives Result 1 below.
+                        enabledcount = enabledcount + 1
                         ' Spaces are removed from the stored URL itself, so a later WriteValues
                         ' saves the stripped form.
                         myurls(i).Url = myurls(i).Url.Replace(" ", "")
@@ -561,19 +548,19 @@ Module Module1
             ' replaced below when anything failed.
             If Result = 0 Then TempString = ok
             ' Some but not all enabled URLs failed: Result 1, details list the failures.
-            If failurl <> okcount And failurl <> 0 Then
+            If failurl <> enabledcount And failurl <> 0 Then
                 Result = 1
                 TempString = Fail
             End If
 
             ' Every enabled URL failed: Result 2.
-            If okcount = failurl And okcount <> 0 Then
+            If enabledcount = failurl And enabledcount <> 0 Then
                 Result = 2
                 TempString = Fail
             End If
 
             ' With no enabled URL the result stays 0 and only the message changes.
-            If okcount = 0 Then
+            If enabledcount = 0 Then
                 TempString = "All url to check are disabled"
             End If
 
@@ -771,21 +758,21 @@ Module Module1
                 CreateAppendElement(root, "StatusUrl" & CStr(i), CStr(myurls(i).StatusUrl))
             Next
 
-            Dim TempString As String, TempString2 As String, TempString3 As String, TempString4 As String
+            Dim TempString As String, ProxySetting As String, TempString3 As String, TempString4 As String
 
             'read null proxy
-            ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\Proxy", TempString2)
+            ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\Proxy", ProxySetting)
             ' A missing or unknown Proxy value writes no Proxy element, and Import then reports
             ' the file as incomplete.
-            If TempString2 = "None" Then CreateAppendElement(root, "Proxy", "None")
+            If ProxySetting = "None" Then CreateAppendElement(root, "Proxy", "None")
 
 
 
-            If TempString2 = "Browser Settings" Then
+            If ProxySetting = "Browser Settings" Then
                 'Caso il default all'cazzo
                 CreateAppendElement(root, "Proxy", "Browser Settings")
             End If
-            If TempString2 = "Manually" Then ' read parameters for Manual Proxy
+            If ProxySetting = "Manually" Then ' read parameters for Manual Proxy
                 CreateAppendElement(root, "Proxy", "Manually")
                 If ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyAddress", TempString) Then CreateAppendElement(root, "ProxyAddress", TempString)
                 If ReadValue("HKLM\SOFTWARE\HealthMonitor\Check\" & CStr(_Name) & "\ProxyPort", TempString3) Then CreateAppendElement(root, "ProxyPort", TempString3)

@@ -67,7 +67,6 @@ Module Module1
       Dim wmiObj As Object
       Dim objItems As Object
       Dim objItem As Object
-      Dim strComputer As String = "."
 
       wmiObj = GetObject("winmgmts:{impersonationLevel=impersonate}!\\.\root\cimv2")
       objItems = wmiObj.ExecQuery("Select * from Win32_ComputerSystem")
@@ -83,14 +82,13 @@ Module Module1
 
   Function Notify(ByVal Result As Integer, ByVal MessageString As String)
     Try
-      Dim objParams() As System.Type = System.Reflection.Assembly.GetEntryAssembly.GetTypes
       Dim flags As System.Reflection.BindingFlags = System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public
       ' The host must expose a public static ProcessNotificationEngine on
       ' CallerNamespace.ProcessNotification taking these seven arguments in this order.
       Dim objType As Type = System.Reflection.Assembly.GetEntryAssembly.GetType(CallerNamespace & ".ProcessNotification")
       Dim objMethod As System.Reflection.MethodInfo = objType.GetMethod("ProcessNotificationEngine", flags)
       Dim objInstance As Object = Nothing
-      Dim Args As Object = New Object()
+      Dim Args As Object
       Args = New Object(6) {}
       Args(0) = Hostname
       Args(1) = _Name
@@ -108,12 +106,11 @@ Module Module1
 
   Function Log2DB(ByVal Result As Integer, ByVal MessageString As String)
     Try
-      Dim objParams() As System.Type = System.Reflection.Assembly.GetEntryAssembly.GetTypes
       Dim flags As System.Reflection.BindingFlags = System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public
       Dim objType As Type = System.Reflection.Assembly.GetEntryAssembly.GetType(CallerNamespace & ".Logging")
       Dim objMethod As System.Reflection.MethodInfo = objType.GetMethod("Log2DB", flags)
       Dim objInstance As Object = Nothing
-      Dim Args As Object = New Object()
+      Dim Args As Object
 
       ' The fifth argument, the trend field list, stays Nothing: this check has no extra fields.
       Args = New Object(4) {}
@@ -133,12 +130,11 @@ Module Module1
   ''' the caller.
   ''' </summary>
   Function Log(ByVal messagestring As String)
-    Dim objParams() As System.Type = System.Reflection.Assembly.GetEntryAssembly.GetTypes
     Dim flags As System.Reflection.BindingFlags = System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public
     Dim objType As Type = System.Reflection.Assembly.GetEntryAssembly.GetType(CallerNamespace & ".Logging")
     Dim objMethod As System.Reflection.MethodInfo = objType.GetMethod("TextFileLogging", flags)
     Dim objInstance As Object = Nothing
-    Dim Args As Object = New Object()
+    Dim Args As Object
     Args = New Object(0) {}
     Args(0) = "[" & _Name & "] " & messagestring
     objMethod.Invoke(objInstance, Args)
