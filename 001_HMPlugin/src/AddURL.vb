@@ -25,7 +25,7 @@ Public Class AddURL
         Me.CBStatus.Checked = status
     End Sub
 
-    Private clt As DotNetRemoting.DotNetListBox
+    Private UrlList As DotNetRemoting.DotNetListBox
     Private Sub btn_saveURL_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_saveURL.Click
         If URLTextBox.Text.Trim() = "" Then
             MsgBox("Enter valid URL", MsgBoxStyle.Exclamation + MsgBoxStyle.OKOnly, "Health Monitor Interface")
@@ -33,26 +33,26 @@ Public Class AddURL
             Exit Sub
         End If
 
-        Dim bs As HM_Plugin.Url2check
+        Dim newurl As HM_Plugin.Url2check
         Dim i As Integer
-        bs = New HM_Plugin.Url2check
+        newurl = New HM_Plugin.Url2check
 
         Try
 
-            bs.Url = Labelhttp.Text + ValidateAddURL(URLTextBox.Text, PortNumber.Value)
-            bs.StatusUrl = CBStatus.CheckState
-            For i = 0 To clt.InternalListBox.Items.Count - 1
+            newurl.Url = Labelhttp.Text + ValidateAddURL(URLTextBox.Text, PortNumber.Value)
+            newurl.StatusUrl = CBStatus.CheckState
+            For i = 0 To UrlList.InternalListBox.Items.Count - 1
                 ' The comparison ignores case, so "HOST" matches "host".
-                If StrComp(bs.Url, clt.InternalListBox.Items.Item(i).item.url, CompareMethod.Text) = 0 Then
+                If StrComp(newurl.Url, UrlList.InternalListBox.Items.Item(i).item.url, CompareMethod.Text) = 0 Then
                     MsgBox("Url already exist", MsgBoxStyle.OKOnly)
                     Exit Sub
                 End If
 
             Next
-            If Not bs.StatusUrl Then
-                clt.AddItem(bs, Color.Red)
+            If Not newurl.StatusUrl Then
+                UrlList.AddItem(newurl, Color.Red)
             Else
-                clt.AddItem(bs, Color.Blue)
+                UrlList.AddItem(newurl, Color.Blue)
 
             End If
 
@@ -62,17 +62,16 @@ Public Class AddURL
                 Me.Close()
             End If
         Catch ex As Exception
-            MsgBox(ex.Message.ToString)
+            MsgBox(ex.Message)
         End Try
         URLTextBox.Text = ""
-        bs = Nothing
+        newurl = Nothing
         i = 0
     End Sub
 
     Private Sub AddURL_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The caller must put the target list in Tag before the form loads.
-        clt = Me.Tag
-        clt = clt
+        UrlList = Me.Tag
     End Sub
 
     Function ValidateAddURL(ByVal url As String, ByVal port_number As String) As String
@@ -100,7 +99,7 @@ Public Class AddURL
                 url = Mid(url, 1, pos)
             End If
         Catch ex As Exception
-            MsgBox("Into Edit" + ex.Message.ToString)
+            MsgBox("Into Edit" + ex.Message)
         End Try
         pt_str = Nothing
         pos = Nothing
@@ -110,6 +109,6 @@ Public Class AddURL
 
     Private Sub AddURL_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
 
-        clt = Nothing
+        UrlList = Nothing
     End Sub
 End Class

@@ -45,7 +45,7 @@ Public Class proxyfrm
                     End If
                 End If
             Catch ex As Exception
-                MsgBox(ex.Message.ToString)
+                MsgBox(ex.Message)
             End Try
 
         End If
