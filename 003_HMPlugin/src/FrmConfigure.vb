@@ -127,34 +127,34 @@ Public Class FrmConfigure
 
     Private Function RetrieveValues() As Boolean
         Dim ConsideredFolders As String
-        Dim Folders() As Char = {";"c}
-        Dim CountPatterns As Integer
-        Dim pattern As Integer
+        Dim FolderSeparator() As Char = {";"c}
+        Dim PatternIndex As Integer
+        Dim PatternCount As Integer
 
         Try
             Hostname = TextBox1.Text
             CheckEnabled = chkEnabled.Checked
             LoggingEnabled = chkLoggingEnabled.Checked
             ConsideredFolders = ""
-            CountPatterns = 0
-            pattern = 0
+            PatternIndex = 0
+            PatternCount = 0
 
             ' Each selected path ends in ";". For example, "C:\;C:\\Temp;" becomes "C:\;C:\\Temp"
             ' and splits into two entries.
             ConsideredFolders = ExtractSelectedFolders(TreeViewFileSystem.Nodes)
             If ConsideredFolders <> "" Then
                 ConsideredFolders = ConsideredFolders.Remove(ConsideredFolders.Length - 1, 1)
-                FoldersArray = ConsideredFolders.Split(Folders)
+                FoldersArray = ConsideredFolders.Split(FolderSeparator)
             Else
                 ' No ticked folder saves no folders, so that unticking them all is kept.
                 FoldersArray = New String() {}
             End If
 
-            pattern = ListBoxFilePattern.Items.Count
-            If pattern <> 0 Then
-                ReDim FilePatternsArray(pattern - 1)
-                For CountPatterns = 0 To pattern - 1
-                    FilePatternsArray(CountPatterns) = ListBoxFilePattern.Items.Item(CountPatterns)
+            PatternCount = ListBoxFilePattern.Items.Count
+            If PatternCount <> 0 Then
+                ReDim FilePatternsArray(PatternCount - 1)
+                For PatternIndex = 0 To PatternCount - 1
+                    FilePatternsArray(PatternIndex) = ListBoxFilePattern.Items.Item(PatternIndex)
                 Next
             Else
                 ' An emptied list saves no patterns, so that Remove All is kept.
@@ -177,20 +177,20 @@ Public Class FrmConfigure
     End Function
 
     Private Sub SetValues()
-        Dim VolumeLabel As String
+        Dim DriveName As String
         Dim DriveNames As Object
         Dim DriveTree As TreeNode
         Dim Drive As DirectoryInfo
 
         Try
             DriveNames = Environment.GetLogicalDrives
-            For Each VolumeLabel In DriveNames
+            For Each DriveName In DriveNames
                 ' An IOException, such as from a drive with no media, skips only that drive.
                 Try
-                    If VolumeLabel = "A:\" Then GoTo NextDrive
-                    Drive = New DirectoryInfo(VolumeLabel)
+                    If DriveName = "A:\" Then GoTo NextDrive
+                    Drive = New DirectoryInfo(DriveName)
                     DriveTree = New TreeNode
-                    DriveTree.Text = VolumeLabel
+                    DriveTree.Text = DriveName
                     TreeViewFileSystem.Nodes.Add(DriveTree)
                     CheckNode(DriveTree)
                     AddFolderNode(Drive, DriveTree, 1)
